@@ -870,8 +870,8 @@ Public Class Form1
 
                     Case Is <> 884
                         MsgBox("ライセンス未認証のため作成出来る任意図形の数が制限されます。", MsgBoxStyle.Information, Me.Text)
-                        If intTryCount > (strZahyoList.Count - 1) Then
-                            intTryCount = strZahyoList.Count - 1
+                        If intTryCount > (strZahyoList.Count - 2) Then
+                            intTryCount = strZahyoList.Count - 2
                         End If
 
                     Case Else

@@ -153,8 +153,8 @@ Module ZahyoDataSet
                 strBuf.Append("pn" & CStr(Data.Sudtten(ii).shtPenColor) & vbCrLf)
 
                 '点群図形（画面で選択できない図形）のためz3コマンドを発生するようにした
-                If Data.SudtSen(ii).strZukeiZokusei = "z3" Then
-                    strBuf.Append(Data.SudtSen(ii).strZukeiZokusei & vbCrLf)
+                If Data.Sudtten(ii).strZukeiZokusei = "z3" Then
+                    strBuf.Append(Data.Sudtten(ii).strZukeiZokusei & vbCrLf)
                 End If
 
                 strBuf.Append("pt " & dbl_xuku & " " & dbl_yuku & vbCrLf)
