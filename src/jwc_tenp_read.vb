@@ -205,20 +205,12 @@ Public Class jwc_tenp_read
                             blnSunpou = True
                         Case "#"
                             blnSunpou = False
-                        Case "sl"
+                        Case "sl", "sc", "se", "so", "sg"
                             ReDim Preserve .SudtSolid(UBound(.SudtSolid) + 1)
                             With .SudtSolid(UBound(.SudtSolid))
-                                .strSolidType = "sl" & UBound(strWord) \ 2
-                                .intPenColor = intSolidColor
-                                .dblX1 = dblNum(0) : .dblY1 = dblNum(1)
-                                .dblX2 = dblNum(2) : .dblY2 = dblNum(3)
-                                .dblX3 = dblNum(4) : .dblY3 = dblNum(5)
-                                .dblX4 = dblNum(6) : .dblY4 = dblNum(7)
-                            End With
-                        Case "sc", "se", "so", "sg"
-                            ReDim Preserve .SudtSolid(UBound(.SudtSolid) + 1)
-                            With .SudtSolid(UBound(.SudtSolid))
+                                ' sl は点の数で sl2, sl3, sl4
                                 .strSolidType = strWord(0)
+                                If strWord(0) = "sl" Then .strSolidType = "sl" & UBound(strWord) \ 2
                                 .intPenColor = intSolidColor
                                 .dblX1 = dblNum(0) : .dblY1 = dblNum(1)
                                 .dblX2 = dblNum(2) : .dblY2 = dblNum(3)

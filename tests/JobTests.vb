@@ -51,34 +51,33 @@ Public Class JobTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub SlabBoxShowsNameLevelDepthAndBottom()
-        Using app As New Desktop(3)
-            Desktop.Clip("S1" & vbTab & "-50" & vbTab & "150")
+    ''' <summary>Draws one row of type intType with 線色 1, 文字種 3 and レイヤ 0.</summary>
+    Private Shared Function DrawRow(ByVal intType As Integer, ByVal strRow As String) As String
+        Using app As New Desktop(intType)
+            Desktop.Clip(strRow)
             app.FromClipboard()
             app.Settings(0, 2, 0)
             app.Execute()
-            Dim strOut As String = app.Output()
-            Assert.Contains("-575 450 575 450", strOut)
-            For Each strText As String In {"S1", "-50", "150", "-200"}
-                Assert.Contains("""" & strText & vbCrLf, strOut)
-            Next
+            Return app.Output()
         End Using
+    End Function
+
+    <Fact>
+    Public Sub SlabBoxShowsNameLevelDepthAndBottom()
+        Dim strOut As String = DrawRow(3, "S1" & vbTab & "-50" & vbTab & "150")
+        Assert.Contains("-575 450 575 450", strOut)
+        For Each strText As String In {"S1", "-50", "150", "-200"}
+            Assert.Contains("""" & strText & vbCrLf, strOut)
+        Next
     End Sub
 
     <Fact>
     Public Sub DoorCircleShowsNameHeightsAndSum()
-        Using app As New Desktop(4)
-            Desktop.Clip("SD-1" & vbTab & "900" & vbTab & "2000")
-            app.FromClipboard()
-            app.Settings(0, 2, 0)
-            app.Execute()
-            Dim strOut As String = app.Output()
-            Assert.Contains("ci 0 0 500" & vbCrLf, strOut)
-            For Each strText As String In {"SD-1", "900", "2000", "2900"}
-                Assert.Contains("""" & strText & vbCrLf, strOut)
-            Next
-        End Using
+        Dim strOut As String = DrawRow(4, "SD-1" & vbTab & "900" & vbTab & "2000")
+        Assert.Contains("ci 0 0 500" & vbCrLf, strOut)
+        For Each strText As String In {"SD-1", "900", "2000", "2900"}
+            Assert.Contains("""" & strText & vbCrLf, strOut)
+        Next
     End Sub
 
     ''' <summary>Draws 任意図形 rows under the header NAME/W, with settings left by an earlier run.</summary>
