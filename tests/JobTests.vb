@@ -80,11 +80,11 @@ Public Class JobTests
         Next
     End Sub
 
-    ''' <summary>Draws 任意図形 rows under the header NAME/W, with settings left by an earlier run.</summary>
+    ''' <summary>Draws 任意図形 rows under the header NAME/W, with the BF_Sign.dat that ships with the program.</summary>
     Private Shared Function DrawFigures(ByVal intRows As Integer) As String
         Dim strFolder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(strFolder)
-        File.WriteAllText(Path.Combine(strFolder, "BF_Sign.dat"), "BF_Sign ver1.0.0.4" & vbCrLf & "4" & vbCrLf & "0" & vbCrLf & "2" & vbCrLf & "0" & vbCrLf & vbCrLf & vbCrLf)
+        File.Copy(Path.Combine(Desktop.Base, "BF_Sign.dat"), Path.Combine(strFolder, "BF_Sign.dat"))
         Using app As New Desktop(5, strFolder)
             Desktop.Clip({"NAME" & vbTab & "W"}.Concat(Enumerable.Range(1, intRows).Select(Function(i) "A" & i & vbTab & i * 100)).ToArray())
             app.FromClipboard()
