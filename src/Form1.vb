@@ -24,7 +24,7 @@ Public Class Form1
     Dim strErr_mes(20) As String
     Dim bytErr_no As Byte
     Dim dblHosei As Double '文字の基本の長さ
-    Dim udtLayNo As Integer
+    Dim udtLayNo As Integer = -1
     Dim udtColorNo As Integer
     Dim udtLineNo As Integer
     Dim udtDotColorNo As Integer
@@ -103,6 +103,7 @@ Public Class Form1
         Dim strCliphodArray() As String
         Dim strCheckedArray() As String
         Gloval.Init()
+        strZahyoList.Clear()
         Try
 
             If Clipboard.ContainsText Then
@@ -132,7 +133,7 @@ Public Class Form1
                             Exit Sub
                         End If
 
-                        If Not Regex.IsMatch(strCheckedArray(0), "[F|f|FW|fw]") Then
+                        If Not Regex.IsMatch(strCheckedArray(0), "(F|f|FW|fw)") Then
                             MsgBox("基礎の名前が不正です。", MsgBoxStyle.Critical, Me.Text)
                             Exit Sub
                         End If
@@ -969,6 +970,7 @@ Public Class Form1
             If Not (UBound(.JwcTempData.SudtSen) = 0) Then
                 For lngLine = 1 To UBound(.JwcTempData.SudtSen)
                     ZahyouHikaku(epPoint, .JwcTempData.SudtSen(lngLine).dblX1, .JwcTempData.SudtSen(lngLine).dblY1)
+                    ZahyouHikaku(epPoint, .JwcTempData.SudtSen(lngLine).dblX2, .JwcTempData.SudtSen(lngLine).dblY2)
                 Next
             End If
 
@@ -1127,6 +1129,7 @@ Public Class Form1
         dblC3y1 = dblInsertY - (dblFugoHight / 2 + dblMojiHight) * dblHosei
 
 
+        Call WriteLay(CInt(dblWriteLayer))
         strWbuff.Append("pn9")
         strWbuff.Append(vbCrLf)
         strWbuff.Append("pt ")
@@ -1444,6 +1447,7 @@ Public Class Form1
         Dim Fugo As New List(Of Double)
         Dim dblhon As Double = 30
         Dim dblSX, dblSY As Double
+        Call WriteLay(CInt(dblWriteLayer))
         strWbuff.Append("pn9")
         strWbuff.Append(vbCrLf)
         strWbuff.Append("pt ")
@@ -1722,6 +1726,7 @@ Public Class Form1
 
         If intFg = DialogResult.OK Then
             Gloval.Init()
+            strZahyoList.Clear()
             Select Case ComboBox1.SelectedIndex
                 Case 0
                     Try

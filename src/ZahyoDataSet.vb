@@ -261,7 +261,7 @@ Module ZahyoDataSet
                         dbl_xuku = Data.SudtSolid(ii).dblX1 + dbl_X + dblOffSetX
                         dbl_yuku = Data.SudtSolid(ii).dblY1 + dbl_Y + dblOffSetY
                         ' Only the first point is moved here. The remaining fields are passed
-                        ' on exactly as stored.
+                        ' on as stored, the third with the turn added.
                         dbl_asize = Data.SudtSolid(ii).dblX2
                         dbl_bsize = Data.SudtSolid(ii).dblY2
                         dbl_aku = Data.SudtSolid(ii).dblX3
@@ -272,7 +272,7 @@ Module ZahyoDataSet
                         MojiRotation(dbl_X, dbl_Y, dbl_xuku, dbl_yuku, dbl_Kakudo)
 
                         '角度を考えると中間点を移動するのは無理があるため、x1,y1のみ移動し、x3の角度を加算して角度を回転する
-                        Data.SudtSolid(ii).dblX3 = Data.SudtSolid(ii).dblX3 + dbl_Kakudo * Math.PI / 180
+                        dbl_aku = dbl_aku + dbl_Kakudo * Math.PI / 180
 
                         strBuf.Append(Data.SudtSolid(ii).strSolidType & " " & dbl_xuku & " " & dbl_yuku & " " & dbl_asize & " " & dbl_bsize & " " & dbl_aku & " " & dbl_bkaku & " " & dbl_csize & " " & dbl_dsize & vbCrLf)
 

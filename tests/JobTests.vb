@@ -40,6 +40,7 @@ Public Class JobTests
             app.Settings(0, 2, 0, "50", "100")
             app.Execute()
             Dim strOut As String = app.Output()
+            Assert.StartsWith("ly0" & vbCrLf & "pn9", strOut)
             Assert.Contains("ci -450 0 525 90 270 1 0", strOut)
             Assert.Contains("ch 0 0 675 0 ""FG1 -50" & vbCrLf, strOut)
             Assert.Contains("""300" & vbCrLf, strOut)
@@ -65,6 +66,8 @@ Public Class JobTests
     <Fact>
     Public Sub SlabBoxShowsNameLevelDepthAndBottom()
         Dim strOut As String = DrawRow(3, "S1" & vbTab & "-50" & vbTab & "150")
+        ' Layer 0 is written too, so the slab does not go to the layer that is current in Jw_cad.
+        Assert.StartsWith("ly0" & vbCrLf, strOut)
         Assert.Contains("-575 450 575 450", strOut)
         For Each strText As String In {"S1", "-50", "150", "-200"}
             Assert.Contains("""" & strText & vbCrLf, strOut)
@@ -74,20 +77,27 @@ Public Class JobTests
     <Fact>
     Public Sub DoorCircleShowsNameHeightsAndSum()
         Dim strOut As String = DrawRow(4, "SD-1" & vbTab & "900" & vbTab & "2000")
+        Assert.StartsWith("ly0" & vbCrLf & "pn9", strOut)
         Assert.Contains("ci 0 0 500" & vbCrLf, strOut)
         For Each strText As String In {"SD-1", "900", "2000", "2900"}
             Assert.Contains("""" & strText & vbCrLf, strOut)
         Next
     End Sub
 
-    ''' <summary>Draws 任意図形 rows under the header NAME/W, with the BF_Sign.dat that ships with the program.</summary>
-    Private Shared Function DrawFigures(ByVal intRows As Integer) As String
+    ''' <summary>
+    ''' Draws 任意図形 rows under the header NAME/W, pasted intPastes times, with the BF_Sign.dat
+    ''' that ships with the program and strLine added to the template.
+    ''' </summary>
+    Private Shared Function DrawFigures(ByVal intRows As Integer, Optional ByVal intPastes As Integer = 1, Optional ByVal strLine As String = "") As String
         Dim strFolder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(strFolder)
         File.Copy(Path.Combine(Desktop.Base, "BF_Sign.dat"), Path.Combine(strFolder, "BF_Sign.dat"))
-        Using app As New Desktop(5, strFolder)
+        File.WriteAllText(Path.Combine(strFolder, "jwc_temp.txt"), File.ReadAllText(Path.Combine(Desktop.Base, "jwc_temp.txt")) & strLine)
+        Using app As New Desktop(5, strFolder, False)
             Desktop.Clip({"NAME" & vbTab & "W"}.Concat(Enumerable.Range(1, intRows).Select(Function(i) "A" & i & vbTab & i * 100)).ToArray())
-            app.FromClipboard()
+            For i As Integer = 1 To intPastes
+                app.FromClipboard()
+            Next
             app.Execute()
             app.Enter()  ' the activation dialog
             app.Enter()  ' the limit message
@@ -106,9 +116,11 @@ Public Class JobTests
         Assert.DoesNotContain("A4", strOut)
         Assert.Equal(3, Split(strOut, "ci ").Length - 1)
 
-        strOut = DrawFigures(1)
-        Assert.Contains("""A1" & vbCrLf, strOut)
-        Assert.Equal(1, Split(strOut, "ci ").Length - 1)
+        ' A second paste takes the rows afresh. A line that ends 500 below the template makes
+        ' it 1500 high, so the copies are 2000 apart.
+        strOut = DrawFigures(2, 2, "0 0 0 -500" & vbLf)
+        Assert.Contains("ch 5100 -1400 400 0 ""A2" & vbCrLf, strOut)
+        Assert.Equal(2, Split(strOut, "ci ").Length - 1)
     End Sub
 
     <Fact>

@@ -84,6 +84,10 @@ Public Class UnitTests
         Assert.Equal(first.SudtSunpou, second.SudtSunpou)
         Assert.Equal(first.SudtSolid, second.SudtSolid)
         Assert.Equal(first.SudtMoji, second.SudtMoji)
+        ' A turn goes into a round solid's third number on output and leaves the figure as read.
+        Dim strTurned As String = ZahyoDataSet.Element_Data_Set(first, 0, 0, 90).ToString()
+        Assert.Contains(" 3 4 " & (5 + Math.PI / 2) & " 6 7 8" & vbCrLf, strTurned)
+        Assert.Equal(strTurned, ZahyoDataSet.Element_Data_Set(first, 0, 0, 90).ToString())
     End Sub
 
     <Fact>
