@@ -10,7 +10,7 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 Public Class Form1
 
-    Private CL As New jwc_tenp_read
+    Private CL As New jwc_temp_read
     Dim strFileName As String = "jwc_temp.txt"
     Dim strFoldName As String '設定フォルダ名
     Dim strProFoldName As String ' プロジェクトフォルダ名
@@ -908,7 +908,7 @@ Public Class Form1
         ' A fresh reader per row makes each copy start from the template's own texts. Replacing in
         ' a shared copy would leave the first row's values in place, and later rows would then
         ' find nothing to match.
-        Dim jwc_tenpSet As New jwc_tenp_read
+        Dim jwc_tempSet As New jwc_temp_read
 
         strCheckedArray = Split(strZahyoList(lngCount), vbTab)
 
@@ -919,13 +919,13 @@ Public Class Form1
 
         'Jwcテンポファイル読込
 
-        If Not (jwc_tenpSet.Jwc_Temp_Get(strFoldName & strFileName, 0)) Then
+        If Not (jwc_tempSet.Jwc_Temp_Get(strFoldName & strFileName, 0)) Then
             MsgBox("正常に【 jwc_temp.txt 】が読込出来ません。" & vbCrLf & vbCrLf & "このまま続けることができません。", MsgBoxStyle.Critical, Me.Text)
             Application.Exit()
             Exit Sub
         End If
 
-        With jwc_tenpSet
+        With jwc_tempSet
             For lngLine = 1 To UBound(.JwcTempData.SudtMoji)
                 For lngColum = 0 To UBound(strIndex)
 
@@ -940,7 +940,7 @@ Public Class Form1
 
         End With
 
-        strWbuff.Append(ZahyoDataSet.Element_Data_Set(jwc_tenpSet.JwcTempData, dblX, dblY, 0, 0, 0, 0, 0).ToString)
+        strWbuff.Append(ZahyoDataSet.Element_Data_Set(jwc_tempSet.JwcTempData, dblX, dblY, 0, 0, 0, 0, 0).ToString)
 
     End Sub
 

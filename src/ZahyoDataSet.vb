@@ -13,7 +13,7 @@ Module ZahyoDataSet
     '    機能説明  : 渡されたデータからParser用部分データを作成し返す。
     '
     '============================================================================
-    Public Function Element_Data_Set(ByVal Data As jwc_tenp_read.JwcData, ByVal dbl_X As Double, ByVal dbl_Y As Double, ByVal dbl_Kakudo As Double, Optional ByVal dblOffSetX As Double = 0, Optional ByVal dblOffSetY As Double = 0, Optional ByVal intLineType As Integer = 0, Optional ByVal intLineColor As Integer = 0) As System.Text.StringBuilder
+    Public Function Element_Data_Set(ByVal Data As jwc_temp_read.JwcData, ByVal dbl_X As Double, ByVal dbl_Y As Double, ByVal dbl_Kakudo As Double, Optional ByVal dblOffSetX As Double = 0, Optional ByVal dblOffSetY As Double = 0, Optional ByVal intLineType As Integer = 0, Optional ByVal intLineColor As Integer = 0) As System.Text.StringBuilder
         Dim dbl_aku As Double
         Dim dbl_bkaku As Double
         Dim dbl_xuku As Double

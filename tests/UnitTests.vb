@@ -17,10 +17,10 @@ Public Class UnitTests
         "lc10 7", "sl 0 0 1 0 1 1", "sc 1 2 3 4 5 6 7 8",
         "cn0 2 3 0.5 9", "cc2", "ch 7 8 9 0 ""abc def", "cn4", "cv 1 1 0 1 ""X"}) & vbCrLf
 
-    Private Shared Function Read(ByVal strText As String) As jwc_tenp_read
+    Private Shared Function Read(ByVal strText As String) As jwc_temp_read
         Dim strFile As String = Path.GetTempFileName()
         File.WriteAllText(strFile, strText)
-        Dim reader As New jwc_tenp_read
+        Dim reader As New jwc_temp_read
         Assert.True(reader.Jwc_Temp_Get(strFile, 0))
         Return reader
     End Function
@@ -73,11 +73,11 @@ Public Class UnitTests
 
     <Fact>
     Public Sub FigureWrittenByElementDataSetReadsBackTheSame()
-        Dim first As jwc_tenp_read.JwcData = Read(Figure).JwcTempData
+        Dim first As jwc_temp_read.JwcData = Read(Figure).JwcTempData
         Dim strOut As String = ZahyoDataSet.Element_Data_Set(first, 0, 0, 0, 0, 0, 0, 0).ToString()
         ' Each of the two points keeps its own attribute, though the figure has only one line.
         Assert.Contains("pn4" & vbCrLf & "z3" & vbCrLf & "pt 5 6" & vbCrLf & "pn4" & vbCrLf & "pt 7 8", strOut)
-        Dim second As jwc_tenp_read.JwcData = Read(strOut).JwcTempData
+        Dim second As jwc_temp_read.JwcData = Read(strOut).JwcTempData
         Assert.Equal(first.SudtSen, second.SudtSen)
         Assert.Equal(first.SudtEnko, second.SudtEnko)
         Assert.Equal(first.Sudtten, second.Sudtten)
@@ -92,7 +92,7 @@ Public Class UnitTests
 
     <Fact>
     Public Sub ReaderRefusesMissingFile()
-        Assert.False(New jwc_tenp_read().Jwc_Temp_Get(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()), 0))
+        Assert.False(New jwc_temp_read().Jwc_Temp_Get(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()), 0))
     End Sub
 
     <Fact>

@@ -2,7 +2,7 @@
 ''' Reads jwc_temp.txt as Jw_cad writes it: the header, then the selected elements. Header tables
 ''' and element arrays are used from index 1; index 0 stays empty, so UBound 0 means none.
 ''' </summary>
-Public Class jwc_tenp_read
+Public Class jwc_temp_read
 
     Public Structure Header
         Dim strHs() As String
