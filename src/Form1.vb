@@ -520,17 +520,6 @@ Public Class Form1
     ''' </summary>
     Private Sub MakeLine(ByVal dblKitenX As Double, ByVal dblKitenY As Double, ByVal dblPoints() As Double, ByVal intColorNo As Integer, ByVal intLineNo As Integer, ByVal dblKakudo As Double, ByVal intMode As Integer)
         Dim i As Long
-        Dim dblKiten(1) As Double
-        Dim dblTarget(1) As Double
-        Dim dblKaiten(1) As Double
-
-        Dim works As Double
-        Dim misosiru As Double
-
-        dblKiten(0) = dblKitenX
-        dblKiten(1) = dblKitenY
-        dblKaiten(0) = dblKitenX
-        dblKaiten(1) = dblKitenY
 
         ' Colour and line type are written only when they change, and are cached in udtColorNo and
         ' udtLineNo.
@@ -591,26 +580,8 @@ Public Class Form1
     End Sub
 
     Private Sub MakeText(ByVal dblkitenX As Double, ByVal dblKitenY As Double, ByVal dblXp As Double, ByVal dblYp As Double, ByVal dblKakudo As Double, ByVal strText As String, ByVal dblMojiType As Double, ByVal intKiten As Integer, ByVal intMode As Integer)
-        Dim work As Double
-        Dim works As Double
         Dim misosiru As Double
-
-        Dim dblKiten(1) As Double
-        Dim dblTarget(1) As Double
-        Dim dblKaiten(1) As Double
-
-        Dim dblMisosiruX(1) As Double
         Dim dblMisosiruY(1) As Double
-
-        Dim zoom As Double = 1
-        Dim dblTargetkaiten(1) As Double
-
-        dblTarget(0) = dblXp
-        dblTarget(1) = dblYp
-        dblKaiten(0) = dblkitenX
-        dblKaiten(1) = dblKitenY
-        dblKiten(0) = dblkitenX
-        dblKiten(1) = dblKitenY
 
         ' A "cc" line is written only when intKiten differs from udtCc, the last value written
         ' through this method.
@@ -724,7 +695,6 @@ Public Class Form1
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
 
-        Dim I As Integer
         blnCheckState = True
         blnCheckState = False
 
@@ -772,7 +742,6 @@ Public Class Form1
         Dim dblIF1 As Double
         Dim dblL1 As Double
         Dim lngIndex As Long
-        Dim lngIndex2 As Long
         ' SelectedIndex is -1 when nothing is chosen, which InputCheck rejects. The indexes are
         ' 0-based while the header's colour and text-type tables are used from 1, hence the + 1
         ' further on.
@@ -1334,12 +1303,8 @@ Public Class Form1
     ''' the name again to the left.
     ''' </summary>
     Private Sub Make_Surabu(ByVal dblInsertX As Double, ByVal dblInsertY As Double, ByVal Surabu As Gloval.Surabu)
-        Dim dblL() As Double
-        Dim lngIndex As Long
-        Dim lngIndex2 As Long
         Dim Fugo As New List(Of Double)
         Dim dblhon As Double = 25
-        Dim dblSX, dblSY As Double
         Dim misosiru As Double
         Dim fukei As Double
         Dim shimei As Double
@@ -1440,13 +1405,8 @@ Public Class Form1
     ''' </summary>
     Private Sub Make_Tategu(ByVal dblInsertX As Double, ByVal dblInsertY As Double, ByVal Tategu As Gloval.Tategu)
         Dim dblWork As Double
-        Dim dblddd As Double
-        Dim dblL() As Double
-        Dim lngIndex As Long
-        Dim lngIndex2 As Long
         Dim Fugo As New List(Of Double)
         Dim dblhon As Double = 30
-        Dim dblSX, dblSY As Double
         Call WriteLay(CInt(dblWriteLayer))
         strWbuff.Append("pn9")
         strWbuff.Append(vbCrLf)
@@ -1706,7 +1666,6 @@ Public Class Form1
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
 
         Dim intFg As DialogResult
-        Dim itemArray As New System.Text.StringBuilder
         Dim fg As Integer = FreeFile()
         Dim strLine As String
         Dim strArray() As String
