@@ -24,12 +24,10 @@ Public Class Form1
     Dim strErr_mes(20) As String
     Dim bytErr_no As Byte
     Dim dblHosei As Double '文字の基本の長さ
-    Dim udtLayNo As Integer = -1
-    Dim udtColorNo As Integer
-    Dim udtLineNo As Integer
-    Dim udtDotColorNo As Integer
-    Dim udtCnName As Integer
-    Dim udtCc As Integer
+    Dim intLastLay As Integer = -1
+    Dim intLastColor As Integer
+    Dim intLastLine As Integer
+    Dim intLastCc As Integer
     Dim cmds() As String
     Dim dblWriteColor As Double
     Dim dblWriteMojiType As Double
@@ -141,13 +139,13 @@ Public Class Form1
                         ' Each row is appended after the current last slot; the drawing and saving
                         ' loops read from index 1.
                         ReDim Preserve Gloval.udtFoundation(UBound(Gloval.udtFoundation) + 1)
-                        Dim buda As Integer = UBound(Gloval.udtFoundation)
-                        Gloval.udtFoundation(buda).strName = strCheckedArray(0)
-                        Gloval.udtFoundation(buda).dblKataLevel = ChangeNum(strCheckedArray(1))
-                        Gloval.udtFoundation(buda).dblSaki_Hight = ChangeNum(strCheckedArray(2))
-                        Gloval.udtFoundation(buda).dblMoto_Hight = ChangeNum(strCheckedArray(3))
+                        Dim intIndex As Integer = UBound(Gloval.udtFoundation)
+                        Gloval.udtFoundation(intIndex).strName = strCheckedArray(0)
+                        Gloval.udtFoundation(intIndex).dblKataLevel = ChangeNum(strCheckedArray(1))
+                        Gloval.udtFoundation(intIndex).dblSaki_Hight = ChangeNum(strCheckedArray(2))
+                        Gloval.udtFoundation(intIndex).dblMoto_Hight = ChangeNum(strCheckedArray(3))
                         ' dblSokoLevel is dblKataLevel minus dblMoto_Hight: -50 and 650 give -700.
-                        Gloval.udtFoundation(buda).dblSokoLevel = Gloval.udtFoundation(buda).dblKataLevel - Gloval.udtFoundation(buda).dblMoto_Hight
+                        Gloval.udtFoundation(intIndex).dblSokoLevel = Gloval.udtFoundation(intIndex).dblKataLevel - Gloval.udtFoundation(intIndex).dblMoto_Hight
 
                     Case 1 ' 梁の場合
 
@@ -162,11 +160,11 @@ Public Class Form1
                         End If
 
                         ReDim Preserve Gloval.udtBeam(UBound(Gloval.udtBeam) + 1)
-                        Dim buda As Integer = UBound(Gloval.udtBeam)
-                        Gloval.udtBeam(buda).strName = strCheckedArray(0)
-                        Gloval.udtBeam(buda).dblLevel = ChangeNum(strCheckedArray(1))
-                        Gloval.udtBeam(buda).dblWide = ChangeNum(strCheckedArray(2))
-                        Gloval.udtBeam(buda).dblHight = ChangeNum(strCheckedArray(3))
+                        Dim intIndex As Integer = UBound(Gloval.udtBeam)
+                        Gloval.udtBeam(intIndex).strName = strCheckedArray(0)
+                        Gloval.udtBeam(intIndex).dblLevel = ChangeNum(strCheckedArray(1))
+                        Gloval.udtBeam(intIndex).dblWide = ChangeNum(strCheckedArray(2))
+                        Gloval.udtBeam(intIndex).dblHight = ChangeNum(strCheckedArray(3))
 
                     Case 2 ' スラブの場合
 
@@ -181,10 +179,10 @@ Public Class Form1
                         End If
 
                         ReDim Preserve Gloval.udtSurabu(UBound(Gloval.udtSurabu) + 1)
-                        Dim buda As Integer = UBound(Gloval.udtSurabu)
-                        Gloval.udtSurabu(buda).strName = strCheckedArray(0)
-                        Gloval.udtSurabu(buda).dblLevel = ChangeNum(strCheckedArray(1))
-                        Gloval.udtSurabu(buda).dblDeps = ChangeNum(strCheckedArray(2))
+                        Dim intIndex As Integer = UBound(Gloval.udtSurabu)
+                        Gloval.udtSurabu(intIndex).strName = strCheckedArray(0)
+                        Gloval.udtSurabu(intIndex).dblLevel = ChangeNum(strCheckedArray(1))
+                        Gloval.udtSurabu(intIndex).dblDeps = ChangeNum(strCheckedArray(2))
 
                     Case 3 ' 建具記号
                         Dim strSasiteNo() As String
@@ -207,10 +205,10 @@ Public Class Form1
                         End If
 
                         ReDim Preserve Gloval.udtTategu(UBound(Gloval.udtTategu) + 1)
-                        Dim buda As Integer = UBound(Gloval.udtTategu)
-                        Gloval.udtTategu(buda).strName = strCheckedArray(0)
-                        Gloval.udtTategu(buda).dblKoshi = ChangeNum(strCheckedArray(1))
-                        Gloval.udtTategu(buda).dblKaikou = ChangeNum(strCheckedArray(2))
+                        Dim intIndex As Integer = UBound(Gloval.udtTategu)
+                        Gloval.udtTategu(intIndex).strName = strCheckedArray(0)
+                        Gloval.udtTategu(intIndex).dblKoshi = ChangeNum(strCheckedArray(1))
+                        Gloval.udtTategu(intIndex).dblKaikou = ChangeNum(strCheckedArray(2))
 
                     Case Else '任意文字
                         strZahyoList.Add(strCliphodArray(lngRet))
@@ -307,7 +305,7 @@ Public Class Form1
         dblKisoFugo.Add(dblInsertX - dblWakuW / 2)
         dblKisoFugo.Add(dblInsertY + dblWakuH / 2)
 
-        Call WriteLay(CInt(dblWriteLayer))
+        Call WriteLay(dblWriteLayer)
         Call MakeLine(dblInsertX, dblInsertY, dblKisoFugo.ToArray, dblWriteColor + 1, 1, 0, 0)
 
         dblKisoFugo.Clear()
@@ -336,8 +334,8 @@ Public Class Form1
         '記号名
         dblKisoFugo.Clear()
         ' The name is centred in the left column, at the midpoint of its two edges.
-        Dim buddae As Double = (dblInsertX - dblWakuW / 2 + (dblInsertX - dblWakuW / 2 + dblWakuW_L)) / 2
-        Call MakeText(dblInsertX, dblInsertY, buddae, dblInsertY, 0, Foundation.strName, dblWriteMojiType + 1, 4, 0)
+        Dim dblNameX As Double = (dblInsertX - dblWakuW / 2 + (dblInsertX - dblWakuW / 2 + dblWakuW_L)) / 2
+        Call MakeText(dblInsertX, dblInsertY, dblNameX, dblInsertY, 0, Foundation.strName, dblWriteMojiType + 1, 4, 0)
 
         'FG #D
         Call MakeText(dblInsertX, dblInsertY, dblInsertX - dblWakuW / 2 + dblWakuW_L + dblWakuW_R / 2, dblInsertY + dblWakuH / 2 - dblWakuH_R, 0, Foundation.dblKataLevel, dblWriteMojiType + 1, 1, 0)
@@ -506,11 +504,11 @@ Public Class Form1
     Private Sub WriteLay(ByVal intLayNo As Integer)
         ' The layer is written only when it changes, as "ly" plus lower-case hex: layer 10 gives
         ' "lya". ComboBox23 lists 0 to F, so its index is the layer number.
-        If udtLayNo <> intLayNo Then
+        If intLastLay <> intLayNo Then
             strWbuff.Append("ly")
             strWbuff.Append(StrConv(Hex(intLayNo), VbStrConv.Lowercase))
             strWbuff.Append(vbCrLf)
-            udtLayNo = intLayNo
+            intLastLay = intLayNo
         End If
     End Sub
     ''' <summary>
@@ -521,20 +519,20 @@ Public Class Form1
     Private Sub MakeLine(ByVal dblKitenX As Double, ByVal dblKitenY As Double, ByVal dblPoints() As Double, ByVal intColorNo As Integer, ByVal intLineNo As Integer, ByVal dblKakudo As Double, ByVal intMode As Integer)
         Dim i As Long
 
-        ' Colour and line type are written only when they change, and are cached in udtColorNo and
-        ' udtLineNo.
-        If intColorNo <> udtColorNo Then
+        ' Colour and line type are written only when they change, and are cached in intLastColor and
+        ' intLastLine.
+        If intColorNo <> intLastColor Then
             strWbuff.Append("lc")
             strWbuff.Append(intColorNo)
             strWbuff.Append(vbCrLf)
-            udtColorNo = intColorNo
+            intLastColor = intColorNo
         End If
 
-        If intLineNo <> udtLineNo Then
+        If intLineNo <> intLastLine Then
             strWbuff.Append("lt")
             strWbuff.Append(intLineNo)
             strWbuff.Append(vbCrLf)
-            udtLineNo = intLineNo
+            intLastLine = intLineNo
         End If
 
         Select Case intMode
@@ -580,30 +578,30 @@ Public Class Form1
     End Sub
 
     Private Sub MakeText(ByVal dblkitenX As Double, ByVal dblKitenY As Double, ByVal dblXp As Double, ByVal dblYp As Double, ByVal dblKakudo As Double, ByVal strText As String, ByVal dblMojiType As Double, ByVal intKiten As Integer, ByVal intMode As Integer)
-        Dim misosiru As Double
-        Dim dblMisosiruY(1) As Double
+        Dim dblMojiLen As Double
+        Dim dblMojiVector(1) As Double
 
-        ' A "cc" line is written only when intKiten differs from udtCc, the last value written
+        ' A "cc" line is written only when intKiten differs from intLastCc, the last value written
         ' through this method.
-        If udtCc <> intKiten Then
+        If intLastCc <> intKiten Then
             strWbuff.Append("cc")
             strWbuff.Append(intKiten)
             strWbuff.Append(vbCrLf)
-            udtCc = intKiten
+            intLastCc = intKiten
         End If
 
         ' The width vector is the measured text width turned by dblKakudo and scaled by the header
         ' factor of the default group. At angle 0 it is (width * factor, 0).
-        misosiru = StringLenth.Moji_Wide(strText, CL.JwcTempData.SudtHeader.strHcw(dblMojiType), CL.JwcTempData.SudtHeader.strHcd(dblMojiType))
+        dblMojiLen = StringLenth.Moji_Wide(strText, CL.JwcTempData.SudtHeader.strHcw(dblMojiType), CL.JwcTempData.SudtHeader.strHcd(dblMojiType))
 
-        dblMisosiruY(0) = misosiru * Math.Cos(dblKakudo * PI / 180) * Val(CL.JwcTempData.SudtHeader.strHs("&H" & CL.JwcTempData.SudtHeader.strDefGlay))
-        dblMisosiruY(1) = misosiru * Math.Sin(dblKakudo * PI / 180) * Val(CL.JwcTempData.SudtHeader.strHs("&H" & CL.JwcTempData.SudtHeader.strDefGlay))
+        dblMojiVector(0) = dblMojiLen * Math.Cos(dblKakudo * PI / 180) * Val(CL.JwcTempData.SudtHeader.strHs("&H" & CL.JwcTempData.SudtHeader.strDefGlay))
+        dblMojiVector(1) = dblMojiLen * Math.Sin(dblKakudo * PI / 180) * Val(CL.JwcTempData.SudtHeader.strHs("&H" & CL.JwcTempData.SudtHeader.strDefGlay))
 
         Select Case intMode
             Case 1
                 Hanten.HantenModel(dblkitenX, dblKitenY, dblXp, dblYp, "X")
-                dblMisosiruY(0) = -dblMisosiruY(0)
-                dblMisosiruY(1) = -dblMisosiruY(1)
+                dblMojiVector(0) = -dblMojiVector(0)
+                dblMojiVector(1) = -dblMojiVector(1)
             Case 2
                 Hanten.HantenModel(dblkitenX, dblKitenY, dblXp, dblYp, "Y")
                 ' In mode 2 the point is mirrored in Y and the alignment codes 0/2, 3/5 and 6/8
@@ -648,9 +646,9 @@ Public Class Form1
         strWbuff.Append(" ")
         strWbuff.Append(dblYp)
         strWbuff.Append(" ")
-        strWbuff.Append(dblMisosiruY(0))
+        strWbuff.Append(dblMojiVector(0))
         strWbuff.Append(" ")
-        strWbuff.Append(dblMisosiruY(1))
+        strWbuff.Append(dblMojiVector(1))
         strWbuff.Append(" ")
         strWbuff.Append(""""c)
         strWbuff.Append(strText)
@@ -739,15 +737,15 @@ Public Class Form1
 
         Dim dblInsertY, dblInsertX As Double
         Dim Widehosei As Double = 5
-        Dim dblIF1 As Double
-        Dim dblL1 As Double
+        Dim dblRowHight As Double
+        Dim dblBoxHight As Double
         Dim lngIndex As Long
         ' SelectedIndex is -1 when nothing is chosen, which InputCheck rejects. The indexes are
         ' 0-based while the header's colour and text-type tables are used from 1, hence the + 1
         ' further on.
-        dblWriteColor = Val(ComboBox35.SelectedIndex)
-        dblWriteMojiType = Val(ComboBox19.SelectedIndex)
-        dblWriteLayer = Val(ComboBox23.SelectedIndex)
+        dblWriteColor = ComboBox35.SelectedIndex
+        dblWriteMojiType = ComboBox19.SelectedIndex
+        dblWriteLayer = ComboBox23.SelectedIndex
 
 
         If Not (InputCheck()) Then
@@ -770,12 +768,12 @@ Public Class Form1
                 dblMojiHight = CL.JwcTempData.SudtHeader.strHch(dblWriteMojiType + 1)
                 ' Each foundation box is three text heights high, with a gap of two more. With
                 ' height 3 and dblHosei 100 the step is 900 + 600 = 1500.
-                dblIF1 = dblMojiHight * dblHosei
-                dblL1 = dblIF1 * 3
+                dblRowHight = dblMojiHight * dblHosei
+                dblBoxHight = dblRowHight * 3
                 Widehosei = dblMojiHight * 2 * dblHosei
                 For lngIndex = 1 To UBound(Gloval.udtFoundation)
                     dblInsertX = dblKitenX
-                    dblInsertY = dblKitenY - (dblL1 + Widehosei) * (lngIndex - 1)
+                    dblInsertY = dblKitenY - (dblBoxHight + Widehosei) * (lngIndex - 1)
                     Call Make_KisoFugo(dblInsertX, dblInsertY, Gloval.udtFoundation(lngIndex))
                 Next
 
@@ -1037,9 +1035,9 @@ Public Class Form1
     Private Sub Make_Beam_Sign(ByVal dblInsertX As Double, ByVal dblInsertY As Double, ByVal Beam As Gloval.Beam)
         Dim dblhon As Double = 25 '引き出し線の長さ
         Dim dblSX, dblSY As Double
-        ' dblddd is never assigned, so it stays 0. Every width vector below then has Cos = 1 and
+        ' dblKakudo is never assigned, so it stays 0. Every width vector below then has Cos = 1 and
         ' Sin = 0, which means horizontal text.
-        Dim dblddd As Double
+        Dim dblKakudo As Double
         If Not (InputCheck()) Then
             MsgBox(strErr_mes(bytErr_no), MsgBoxStyle.Critical, Me.Text)
             Exit Sub
@@ -1098,7 +1096,7 @@ Public Class Form1
         dblC3y1 = dblInsertY - (dblFugoHight / 2 + dblMojiHight) * dblHosei
 
 
-        Call WriteLay(CInt(dblWriteLayer))
+        Call WriteLay(dblWriteLayer)
         strWbuff.Append("pn9")
         strWbuff.Append(vbCrLf)
         strWbuff.Append("pt ")
@@ -1121,7 +1119,7 @@ Public Class Form1
         strWbuff.Append(" ")
         strWbuff.Append(dblHight * dblHosei)
         strWbuff.Append(" 90 270 1 ")
-        strWbuff.Append(dblddd)
+        strWbuff.Append(dblKakudo)
         strWbuff.Append(vbCrLf)
 
         strWbuff.Append("ci ")
@@ -1131,7 +1129,7 @@ Public Class Form1
         strWbuff.Append(" ")
         strWbuff.Append(dblHight * dblHosei)
         strWbuff.Append(" 270 90 1 ")
-        strWbuff.Append(dblddd)
+        strWbuff.Append(dblKakudo)
         strWbuff.Append(vbCrLf)
 
 
@@ -1174,8 +1172,8 @@ Public Class Form1
         '記号名
         strWbuff.Append("cc4")
         strWbuff.Append(vbCrLf)
-        dblSX = dblHosei * StringLenth.Moji_Wide(Beam.strName & " " & Beam.dblLevel, dblMojiWide, dblMojiD) * Math.Cos(dblddd * PI / 180) / 2
-        dblSY = dblHosei * StringLenth.Moji_Wide(Beam.strName & " " & Beam.dblLevel, dblMojiWide, dblMojiD) * Math.Sin(dblddd * PI / 180) / 2
+        dblSX = dblHosei * StringLenth.Moji_Wide(Beam.strName & " " & Beam.dblLevel, dblMojiWide, dblMojiD) * Math.Cos(dblKakudo * PI / 180) / 2
+        dblSY = dblHosei * StringLenth.Moji_Wide(Beam.strName & " " & Beam.dblLevel, dblMojiWide, dblMojiD) * Math.Sin(dblKakudo * PI / 180) / 2
         Dim strWork As String
         ' A level of 0 is shown as "±0".
         If Beam.dblLevel = 0 Then
@@ -1199,8 +1197,8 @@ Public Class Form1
         strWbuff.Append(vbCrLf)
 
 
-        dblSX = dblHosei * StringLenth.Moji_Wide(Beam.dblWide, dblMojiWide, dblMojiD) * Math.Cos(dblddd * PI / 180) / 2
-        dblSY = dblHosei * StringLenth.Moji_Wide(Beam.dblWide, dblMojiWide, dblMojiD) * Math.Sin(dblddd * PI / 180) / 2
+        dblSX = dblHosei * StringLenth.Moji_Wide(Beam.dblWide, dblMojiWide, dblMojiD) * Math.Cos(dblKakudo * PI / 180) / 2
+        dblSY = dblHosei * StringLenth.Moji_Wide(Beam.dblWide, dblMojiWide, dblMojiD) * Math.Sin(dblKakudo * PI / 180) / 2
         strWbuff.Append("ch ")
         strWbuff.Append(dblC1X1)
         strWbuff.Append(" ")
@@ -1215,8 +1213,8 @@ Public Class Form1
         strWbuff.Append(vbCrLf)
 
 
-        dblSX = dblHosei * StringLenth.Moji_Wide(Beam.dblHight, dblMojiWide, dblMojiD) * Math.Cos(dblddd * PI / 180) / 2
-        dblSY = dblHosei * StringLenth.Moji_Wide(Beam.dblHight, dblMojiWide, dblMojiD) * Math.Sin(dblddd * PI / 180) / 2
+        dblSX = dblHosei * StringLenth.Moji_Wide(Beam.dblHight, dblMojiWide, dblMojiD) * Math.Cos(dblKakudo * PI / 180) / 2
+        dblSY = dblHosei * StringLenth.Moji_Wide(Beam.dblHight, dblMojiWide, dblMojiD) * Math.Sin(dblKakudo * PI / 180) / 2
         strWbuff.Append("ch ")
         strWbuff.Append(dblC2x1)
         strWbuff.Append(" ")
@@ -1240,8 +1238,8 @@ Public Class Form1
         strWbuff.Append("9")
         strWbuff.Append(vbCrLf)
 
-        dblSX = dblHosei * StringLenth.Moji_Wide("*", dblMojiWide, dblMojiD) * Math.Cos(dblddd * PI / 180) / 2
-        dblSY = dblHosei * StringLenth.Moji_Wide("*", dblMojiWide, dblMojiD) * Math.Sin(dblddd * PI / 180) / 2
+        dblSX = dblHosei * StringLenth.Moji_Wide("*", dblMojiWide, dblMojiD) * Math.Cos(dblKakudo * PI / 180) / 2
+        dblSY = dblHosei * StringLenth.Moji_Wide("*", dblMojiWide, dblMojiD) * Math.Sin(dblKakudo * PI / 180) / 2
         strWbuff.Append("cc1")
         strWbuff.Append(vbCrLf)
 
@@ -1278,8 +1276,8 @@ Public Class Form1
 
         strWbuff.Append("cn0 10 10 0 9")
         strWbuff.Append(vbCrLf)
-        dblSX = dblHosei * StringLenth.Moji_Wide(Beam.strName, 10, 0) * Math.Cos(dblddd * PI / 180) / 2
-        dblSY = dblHosei * StringLenth.Moji_Wide(Beam.strName, 10, 0) * Math.Sin(dblddd * PI / 180) / 2
+        dblSX = dblHosei * StringLenth.Moji_Wide(Beam.strName, 10, 0) * Math.Cos(dblKakudo * PI / 180) / 2
+        dblSY = dblHosei * StringLenth.Moji_Wide(Beam.strName, 10, 0) * Math.Sin(dblKakudo * PI / 180) / 2
         strWbuff.Append("ch ")
         ' The outside name sits to the left of the symbol by dblhon plus the arc radius plus half
         ' the symbol width, all scaled.
@@ -1305,45 +1303,45 @@ Public Class Form1
     Private Sub Make_Surabu(ByVal dblInsertX As Double, ByVal dblInsertY As Double, ByVal Surabu As Gloval.Surabu)
         Dim Fugo As New List(Of Double)
         Dim dblhon As Double = 25
-        Dim misosiru As Double
-        Dim fukei As Double
-        Dim shimei As Double
+        Dim dblBoxWide As Double
+        Dim dblRowHight As Double
+        Dim dblBoxHight As Double
         '達筆関数で幅を測定
-        misosiru = StringLenth.Moji_Wide("-1,400", dblMojiWide, dblMojiD) * dblHosei
-        fukei = dblMojiHight * dblHosei
-        shimei = fukei * 3
+        dblBoxWide = StringLenth.Moji_Wide("-1,400", dblMojiWide, dblMojiD) * dblHosei
+        dblRowHight = dblMojiHight * dblHosei
+        dblBoxHight = dblRowHight * 3
 
         Call WriteLay(dblWriteLayer)
 
-        Fugo.Add(dblInsertX - misosiru / 2)
-        Fugo.Add(dblInsertY + shimei / 2)
+        Fugo.Add(dblInsertX - dblBoxWide / 2)
+        Fugo.Add(dblInsertY + dblBoxHight / 2)
 
-        Fugo.Add(dblInsertX + misosiru / 2)
-        Fugo.Add(dblInsertY + shimei / 2)
+        Fugo.Add(dblInsertX + dblBoxWide / 2)
+        Fugo.Add(dblInsertY + dblBoxHight / 2)
 
-        Fugo.Add(dblInsertX + misosiru / 2)
-        Fugo.Add(dblInsertY - shimei / 2)
+        Fugo.Add(dblInsertX + dblBoxWide / 2)
+        Fugo.Add(dblInsertY - dblBoxHight / 2)
 
-        Fugo.Add(dblInsertX - misosiru / 2)
-        Fugo.Add(dblInsertY - shimei / 2)
+        Fugo.Add(dblInsertX - dblBoxWide / 2)
+        Fugo.Add(dblInsertY - dblBoxHight / 2)
 
-        Fugo.Add(dblInsertX - misosiru / 2)
-        Fugo.Add(dblInsertY + shimei / 2)
+        Fugo.Add(dblInsertX - dblBoxWide / 2)
+        Fugo.Add(dblInsertY + dblBoxHight / 2)
 
         Call MakeLine(dblInsertX, dblInsertY, Fugo.ToArray, dblWriteColor + 1, 1, 0, 0)
 
         Fugo.Clear()
-        Fugo.Add(dblInsertX - misosiru / 2)
-        Fugo.Add(dblInsertY + fukei / 2)
-        Fugo.Add(dblInsertX + misosiru / 2)
-        Fugo.Add(dblInsertY + fukei / 2)
+        Fugo.Add(dblInsertX - dblBoxWide / 2)
+        Fugo.Add(dblInsertY + dblRowHight / 2)
+        Fugo.Add(dblInsertX + dblBoxWide / 2)
+        Fugo.Add(dblInsertY + dblRowHight / 2)
         Call MakeLine(dblInsertX, dblInsertY, Fugo.ToArray, dblWriteColor + 1, 1, 0, 0)
         Fugo.Clear()
 
-        Fugo.Add(dblInsertX - misosiru / 2)
-        Fugo.Add(dblInsertY - fukei / 2)
-        Fugo.Add(dblInsertX + misosiru / 2)
-        Fugo.Add(dblInsertY - fukei / 2)
+        Fugo.Add(dblInsertX - dblBoxWide / 2)
+        Fugo.Add(dblInsertY - dblRowHight / 2)
+        Fugo.Add(dblInsertX + dblBoxWide / 2)
+        Fugo.Add(dblInsertY - dblRowHight / 2)
         Call MakeLine(dblInsertX, dblInsertY, Fugo.ToArray, dblWriteColor + 1, 1, 0, 0)
         Fugo.Clear()
 
@@ -1386,7 +1384,7 @@ Public Class Form1
         strWbuff.Append(vbCrLf)
 
         '根改厚
-        Call MakeText(dblInsertX, dblInsertY - shimei / 2 - dblMojiHight * dblHosei, dblInsertX, dblInsertY - shimei / 2 - dblMojiHight * dblHosei, 0, Surabu.dblLevel - Surabu.dblDeps, 0, 4, 0)
+        Call MakeText(dblInsertX, dblInsertY - dblBoxHight / 2 - dblMojiHight * dblHosei, dblInsertX, dblInsertY - dblBoxHight / 2 - dblMojiHight * dblHosei, 0, Surabu.dblLevel - Surabu.dblDeps, 0, 4, 0)
 
         strWbuff.Append("cc3")
         strWbuff.Append(vbCrLf)
@@ -1395,7 +1393,7 @@ Public Class Form1
         strWbuff.Append(vbCrLf)
 
         '記号名
-        Call MakeText(dblInsertX - dblhon * dblHosei - misosiru / 2, dblInsertY, dblInsertX - dblhon * dblHosei - misosiru / 2, dblInsertY, 0, Surabu.strName, 0, 4, 0)
+        Call MakeText(dblInsertX - dblhon * dblHosei - dblBoxWide / 2, dblInsertY, dblInsertX - dblhon * dblHosei - dblBoxWide / 2, dblInsertY, 0, Surabu.strName, 0, 4, 0)
 
     End Sub
     ''' <summary>
@@ -1407,7 +1405,7 @@ Public Class Form1
         Dim dblWork As Double
         Dim Fugo As New List(Of Double)
         Dim dblhon As Double = 30
-        Call WriteLay(CInt(dblWriteLayer))
+        Call WriteLay(dblWriteLayer)
         strWbuff.Append("pn9")
         strWbuff.Append(vbCrLf)
         strWbuff.Append("pt ")
@@ -1706,12 +1704,12 @@ Public Class Form1
                                 strArray = Split(strLine, vbTab)
 
                                 ReDim Preserve Gloval.udtFoundation(UBound(Gloval.udtFoundation) + 1)
-                                Dim buda As Integer = UBound(Gloval.udtFoundation)
-                                Gloval.udtFoundation(buda).strName = strArray(0)
-                                Gloval.udtFoundation(buda).dblKataLevel = ChangeNum(strArray(1))
-                                Gloval.udtFoundation(buda).dblSaki_Hight = ChangeNum(strArray(2))
-                                Gloval.udtFoundation(buda).dblMoto_Hight = ChangeNum(strArray(3))
-                                Gloval.udtFoundation(buda).dblSokoLevel = Gloval.udtFoundation(buda).dblKataLevel - Gloval.udtFoundation(buda).dblMoto_Hight
+                                Dim intIndex As Integer = UBound(Gloval.udtFoundation)
+                                Gloval.udtFoundation(intIndex).strName = strArray(0)
+                                Gloval.udtFoundation(intIndex).dblKataLevel = ChangeNum(strArray(1))
+                                Gloval.udtFoundation(intIndex).dblSaki_Hight = ChangeNum(strArray(2))
+                                Gloval.udtFoundation(intIndex).dblMoto_Hight = ChangeNum(strArray(3))
+                                Gloval.udtFoundation(intIndex).dblSokoLevel = Gloval.udtFoundation(intIndex).dblKataLevel - Gloval.udtFoundation(intIndex).dblMoto_Hight
                             End If
                         Loop
                         Button1.Enabled = True
@@ -1744,10 +1742,10 @@ Public Class Form1
                                 strArray = Split(strLine, vbTab)
 
                                 ReDim Preserve Gloval.udtSurabu(UBound(Gloval.udtSurabu) + 1)
-                                Dim buda As Integer = UBound(Gloval.udtSurabu)
-                                Gloval.udtSurabu(buda).strName = strArray(0)
-                                Gloval.udtSurabu(buda).dblLevel = ChangeNum(strArray(1))
-                                Gloval.udtSurabu(buda).dblDeps = ChangeNum(strArray(2))
+                                Dim intIndex As Integer = UBound(Gloval.udtSurabu)
+                                Gloval.udtSurabu(intIndex).strName = strArray(0)
+                                Gloval.udtSurabu(intIndex).dblLevel = ChangeNum(strArray(1))
+                                Gloval.udtSurabu(intIndex).dblDeps = ChangeNum(strArray(2))
                             End If
                         Loop
                         Button1.Enabled = True
@@ -1774,10 +1772,10 @@ Public Class Form1
                                 strArray = Split(strLine, vbTab)
 
                                 ReDim Preserve Gloval.udtTategu(UBound(Gloval.udtTategu) + 1)
-                                Dim buda As Integer = UBound(Gloval.udtTategu)
-                                Gloval.udtTategu(buda).strName = strArray(0)
-                                Gloval.udtTategu(buda).dblKoshi = ChangeNum(strArray(1))
-                                Gloval.udtTategu(buda).dblKaikou = ChangeNum(strArray(2))
+                                Dim intIndex As Integer = UBound(Gloval.udtTategu)
+                                Gloval.udtTategu(intIndex).strName = strArray(0)
+                                Gloval.udtTategu(intIndex).dblKoshi = ChangeNum(strArray(1))
+                                Gloval.udtTategu(intIndex).dblKaikou = ChangeNum(strArray(2))
                             End If
                         Loop
                         Button1.Enabled = True

@@ -75,11 +75,11 @@ Module Gloval
                     strArray = Split(strLine, vbTab)
 
                     ReDim Preserve udtBeam(UBound(udtBeam) + 1)
-                    Dim buda As Integer = UBound(udtBeam)
-                    udtBeam(buda).strName = strArray(0)
-                    udtBeam(buda).dblLevel = Val(strArray(1))
-                    udtBeam(buda).dblWide = Val(strArray(2))
-                    udtBeam(buda).dblHight = Val(strArray(3))
+                    Dim intIndex As Integer = UBound(udtBeam)
+                    udtBeam(intIndex).strName = strArray(0)
+                    udtBeam(intIndex).dblLevel = Val(strArray(1))
+                    udtBeam(intIndex).dblWide = Val(strArray(2))
+                    udtBeam(intIndex).dblHight = Val(strArray(3))
                 End If
             Loop
         Catch exThrw As Exception
