@@ -16,8 +16,8 @@ Module ZahyoDataSet
     Public Function Element_Data_Set(ByVal Data As jwc_temp_read.JwcData, ByVal dbl_X As Double, ByVal dbl_Y As Double, ByVal dbl_Kakudo As Double, Optional ByVal dblOffSetX As Double = 0, Optional ByVal dblOffSetY As Double = 0, Optional ByVal intLineType As Integer = 0, Optional ByVal intLineColor As Integer = 0) As System.Text.StringBuilder
         Dim dbl_aku As Double
         Dim dbl_bkaku As Double
-        Dim dbl_xuku As Double
-        Dim dbl_yuku As Double
+        Dim dbl_X1 As Double
+        Dim dbl_Y1 As Double
         Dim dbl_asize As Double
         Dim dbl_bsize As Double
         Dim dbl_csize As Double
@@ -49,12 +49,12 @@ Module ZahyoDataSet
             ' The offset is added before rotating about the base point, so the offset turns
             ' with the drawing. Example: point (10,5), base (100,200), offset (3,4) gives
             ' (113,209) before rotation.
-            dbl_xuku = Data.SudtSen(ii).dblX1 + dbl_X + dblOffSetX
-            dbl_yuku = Data.SudtSen(ii).dblY1 + dbl_Y + dblOffSetY
+            dbl_X1 = Data.SudtSen(ii).dblX1 + dbl_X + dblOffSetX
+            dbl_Y1 = Data.SudtSen(ii).dblY1 + dbl_Y + dblOffSetY
             dbl_asize = Data.SudtSen(ii).dblX2 + dbl_X + dblOffSetX
             dbl_bsize = Data.SudtSen(ii).dblY2 + dbl_Y + dblOffSetY
 
-            MojiRotation(dbl_X, dbl_Y, dbl_xuku, dbl_yuku, dbl_Kakudo)
+            MojiRotation(dbl_X, dbl_Y, dbl_X1, dbl_Y1, dbl_Kakudo)
             MojiRotation(dbl_X, dbl_Y, dbl_asize, dbl_bsize, dbl_Kakudo)
 
             ' The change check compares the element's own colour even when an override is
@@ -85,19 +85,19 @@ Module ZahyoDataSet
 
             ' Numbers joined with & are formatted with the current culture, so the decimal
             ' separator follows the machine's regional settings.
-            strBuf.Append(dbl_xuku & " " & dbl_yuku & " " & dbl_asize & " " & dbl_bsize & vbCrLf)
+            strBuf.Append(dbl_X1 & " " & dbl_Y1 & " " & dbl_asize & " " & dbl_bsize & vbCrLf)
         Next
 
         '円弧出力
         If UBound(Data.SudtEnko) Then
             For ii = 1 To UBound(Data.SudtEnko)
-                dbl_xuku = Data.SudtEnko(ii).dblX1 + dbl_X + dblOffSetX
-                dbl_yuku = Data.SudtEnko(ii).dblY1 + dbl_Y + dblOffSetY
+                dbl_X1 = Data.SudtEnko(ii).dblX1 + dbl_X + dblOffSetX
+                dbl_Y1 = Data.SudtEnko(ii).dblY1 + dbl_Y + dblOffSetY
                 ' The centre is moved by rotation, and the turn is added to the tilt. The
                 ' radius, start angle and end angle are written as stored.
                 dbl_bkaku = Data.SudtEnko(ii).dblKatamuki + dbl_Kakudo
 
-                MojiRotation(dbl_X, dbl_Y, dbl_xuku, dbl_yuku, dbl_Kakudo)
+                MojiRotation(dbl_X, dbl_Y, dbl_X1, dbl_Y1, dbl_Kakudo)
 
                 If strLineColor <> CStr(Data.SudtEnko(ii).shtPenColor) Then
                     strLineColor = CStr(Data.SudtEnko(ii).shtPenColor)
@@ -117,7 +117,7 @@ Module ZahyoDataSet
                     End If
                 End If
 
-                strBuf.Append("ci " & dbl_xuku & " " & dbl_yuku & " " & Data.SudtEnko(ii).dblHankei)
+                strBuf.Append("ci " & dbl_X1 & " " & dbl_Y1 & " " & Data.SudtEnko(ii).dblHankei)
 
                 ' A full-circle flag of 1 writes only the centre and radius. Any other value
                 ' also writes the start angle, end angle, flattening and tilt.
@@ -134,10 +134,10 @@ Module ZahyoDataSet
         '点出力
         If UBound(Data.Sudtten) Then
             For ii = 1 To UBound(Data.Sudtten)
-                dbl_xuku = Data.Sudtten(ii).dblX1 + dbl_X + dblOffSetX
-                dbl_yuku = Data.Sudtten(ii).dblY1 + dbl_Y + dblOffSetY
+                dbl_X1 = Data.Sudtten(ii).dblX1 + dbl_X + dblOffSetX
+                dbl_Y1 = Data.Sudtten(ii).dblY1 + dbl_Y + dblOffSetY
 
-                MojiRotation(dbl_X, dbl_Y, dbl_xuku, dbl_yuku, dbl_Kakudo)
+                MojiRotation(dbl_X, dbl_Y, dbl_X1, dbl_Y1, dbl_Kakudo)
 
                 If strLineColor <> CStr(Data.Sudtten(ii).shtPenColor) Then
                     strLineColor = CStr(Data.Sudtten(ii).shtPenColor)
@@ -157,19 +157,19 @@ Module ZahyoDataSet
                     strBuf.Append(Data.Sudtten(ii).strZukeiZokusei & vbCrLf)
                 End If
 
-                strBuf.Append("pt " & dbl_xuku & " " & dbl_yuku & vbCrLf)
+                strBuf.Append("pt " & dbl_X1 & " " & dbl_Y1 & vbCrLf)
             Next
         End If
 
         '寸法出力
         If UBound(Data.SudtSunpou) Then
             For ii = 1 To UBound(Data.SudtSunpou)
-                dbl_xuku = Data.SudtSunpou(ii).SudtSen.dblX1 + dbl_X + dblOffSetX
-                dbl_yuku = Data.SudtSunpou(ii).SudtSen.dblY1 + dbl_Y + dblOffSetY
+                dbl_X1 = Data.SudtSunpou(ii).SudtSen.dblX1 + dbl_X + dblOffSetX
+                dbl_Y1 = Data.SudtSunpou(ii).SudtSen.dblY1 + dbl_Y + dblOffSetY
                 dbl_asize = Data.SudtSunpou(ii).SudtSen.dblX2 + dbl_X + dblOffSetX
                 dbl_bsize = Data.SudtSunpou(ii).SudtSen.dblY2 + dbl_Y + dblOffSetY
 
-                MojiRotation(dbl_X, dbl_Y, dbl_xuku, dbl_yuku, dbl_Kakudo)
+                MojiRotation(dbl_X, dbl_Y, dbl_X1, dbl_Y1, dbl_Kakudo)
                 MojiRotation(dbl_X, dbl_Y, dbl_asize, dbl_bsize, dbl_Kakudo)
 
                 If strLineColor <> CStr(Data.SudtSunpou(ii).SudtSen.shtPenColor) Then
@@ -193,15 +193,15 @@ Module ZahyoDataSet
                 ' A dimension is written as msg, its line, its text line, then # to close the
                 ' block.
                 strBuf.Append("msg" & vbCrLf)
-                strBuf.Append(dbl_xuku & " " & dbl_yuku & " " & dbl_asize & " " & dbl_bsize & vbCrLf)
+                strBuf.Append(dbl_X1 & " " & dbl_Y1 & " " & dbl_asize & " " & dbl_bsize & vbCrLf)
 
-                dbl_xuku = Data.SudtSunpou(ii).SudtMoji.dblX1 + dbl_X + dblOffSetX
-                dbl_yuku = Data.SudtSunpou(ii).SudtMoji.dblY1 + dbl_Y + dblOffSetY
+                dbl_X1 = Data.SudtSunpou(ii).SudtMoji.dblX1 + dbl_X + dblOffSetX
+                dbl_Y1 = Data.SudtSunpou(ii).SudtMoji.dblY1 + dbl_Y + dblOffSetY
 
-                MojiRotation(dbl_X, dbl_Y, dbl_xuku, dbl_yuku, dbl_Kakudo)
+                MojiRotation(dbl_X, dbl_Y, dbl_X1, dbl_Y1, dbl_Kakudo)
 
                 ' The text follows a single opening quote and runs to the end of the line.
-                strBuf.Append(Data.SudtSunpou(ii).SudtMoji.strType & " " & dbl_xuku & " " & dbl_yuku & " " & Data.SudtSunpou(ii).SudtMoji.dbl_LX & " " & Data.SudtSunpou(ii).SudtMoji.dbl_LY & " """ & Data.SudtSunpou(ii).SudtMoji.strString & vbCrLf)
+                strBuf.Append(Data.SudtSunpou(ii).SudtMoji.strType & " " & dbl_X1 & " " & dbl_Y1 & " " & Data.SudtSunpou(ii).SudtMoji.dbl_LX & " " & Data.SudtSunpou(ii).SudtMoji.dbl_LY & " """ & Data.SudtSunpou(ii).SudtMoji.strString & vbCrLf)
 
                 strBuf.Append("#" & vbCrLf)
             Next
@@ -217,33 +217,33 @@ Module ZahyoDataSet
 
                 Select Case Data.SudtSolid(ii).strSolidType
                     Case "sl2"
-                        dbl_xuku = Data.SudtSolid(ii).dblX1 + dbl_X + dblOffSetX
-                        dbl_yuku = Data.SudtSolid(ii).dblY1 + dbl_Y + dblOffSetY
+                        dbl_X1 = Data.SudtSolid(ii).dblX1 + dbl_X + dblOffSetX
+                        dbl_Y1 = Data.SudtSolid(ii).dblY1 + dbl_Y + dblOffSetY
                         dbl_asize = Data.SudtSolid(ii).dblX2 + dbl_X + dblOffSetX
                         dbl_bsize = Data.SudtSolid(ii).dblY2 + dbl_Y + dblOffSetY
 
-                        MojiRotation(dbl_X, dbl_Y, dbl_xuku, dbl_yuku, dbl_Kakudo)
+                        MojiRotation(dbl_X, dbl_Y, dbl_X1, dbl_Y1, dbl_Kakudo)
                         MojiRotation(dbl_X, dbl_Y, dbl_asize, dbl_bsize, dbl_Kakudo)
 
                         ' sl2, sl3 and sl4 are all written as sl followed by two, three or
                         ' four moved points.
-                        strBuf.Append("sl " & dbl_xuku & " " & dbl_yuku & " " & dbl_asize & " " & dbl_bsize & vbCrLf)
+                        strBuf.Append("sl " & dbl_X1 & " " & dbl_Y1 & " " & dbl_asize & " " & dbl_bsize & vbCrLf)
                     Case "sl3"
-                        dbl_xuku = Data.SudtSolid(ii).dblX1 + dbl_X + dblOffSetX
-                        dbl_yuku = Data.SudtSolid(ii).dblY1 + dbl_Y + dblOffSetY
+                        dbl_X1 = Data.SudtSolid(ii).dblX1 + dbl_X + dblOffSetX
+                        dbl_Y1 = Data.SudtSolid(ii).dblY1 + dbl_Y + dblOffSetY
                         dbl_asize = Data.SudtSolid(ii).dblX2 + dbl_X + dblOffSetX
                         dbl_bsize = Data.SudtSolid(ii).dblY2 + dbl_Y + dblOffSetY
                         dbl_aku = Data.SudtSolid(ii).dblX3 + dbl_X + dblOffSetX
                         dbl_bkaku = Data.SudtSolid(ii).dblY3 + dbl_Y + dblOffSetY
 
-                        MojiRotation(dbl_X, dbl_Y, dbl_xuku, dbl_yuku, dbl_Kakudo)
+                        MojiRotation(dbl_X, dbl_Y, dbl_X1, dbl_Y1, dbl_Kakudo)
                         MojiRotation(dbl_X, dbl_Y, dbl_asize, dbl_bsize, dbl_Kakudo)
                         MojiRotation(dbl_X, dbl_Y, dbl_aku, dbl_bkaku, dbl_Kakudo)
 
-                        strBuf.Append("sl " & dbl_xuku & " " & dbl_yuku & " " & dbl_asize & " " & dbl_bsize & " " & dbl_aku & " " & dbl_bkaku & vbCrLf)
+                        strBuf.Append("sl " & dbl_X1 & " " & dbl_Y1 & " " & dbl_asize & " " & dbl_bsize & " " & dbl_aku & " " & dbl_bkaku & vbCrLf)
                     Case "sl4"
-                        dbl_xuku = Data.SudtSolid(ii).dblX1 + dbl_X + dblOffSetX
-                        dbl_yuku = Data.SudtSolid(ii).dblY1 + dbl_Y + dblOffSetY
+                        dbl_X1 = Data.SudtSolid(ii).dblX1 + dbl_X + dblOffSetX
+                        dbl_Y1 = Data.SudtSolid(ii).dblY1 + dbl_Y + dblOffSetY
                         dbl_asize = Data.SudtSolid(ii).dblX2 + dbl_X + dblOffSetX
                         dbl_bsize = Data.SudtSolid(ii).dblY2 + dbl_Y + dblOffSetY
                         dbl_aku = Data.SudtSolid(ii).dblX3 + dbl_X + dblOffSetX
@@ -251,15 +251,15 @@ Module ZahyoDataSet
                         dbl_csize = Data.SudtSolid(ii).dblX4 + dbl_X + dblOffSetX
                         dbl_dsize = Data.SudtSolid(ii).dblY4 + dbl_Y + dblOffSetY
 
-                        MojiRotation(dbl_X, dbl_Y, dbl_xuku, dbl_yuku, dbl_Kakudo)
+                        MojiRotation(dbl_X, dbl_Y, dbl_X1, dbl_Y1, dbl_Kakudo)
                         MojiRotation(dbl_X, dbl_Y, dbl_asize, dbl_bsize, dbl_Kakudo)
                         MojiRotation(dbl_X, dbl_Y, dbl_aku, dbl_bkaku, dbl_Kakudo)
                         MojiRotation(dbl_X, dbl_Y, dbl_csize, dbl_dsize, dbl_Kakudo)
 
-                        strBuf.Append("sl " & dbl_xuku & " " & dbl_yuku & " " & dbl_asize & " " & dbl_bsize & " " & dbl_aku & " " & dbl_bkaku & " " & dbl_csize & " " & dbl_dsize & vbCrLf)
+                        strBuf.Append("sl " & dbl_X1 & " " & dbl_Y1 & " " & dbl_asize & " " & dbl_bsize & " " & dbl_aku & " " & dbl_bkaku & " " & dbl_csize & " " & dbl_dsize & vbCrLf)
                     Case Else '角度がありうる図形sl5,sl6は、回転により本来8点になるべき点列数が16などの偶数になるため、ここに分類し、回転するようにした。
-                        dbl_xuku = Data.SudtSolid(ii).dblX1 + dbl_X + dblOffSetX
-                        dbl_yuku = Data.SudtSolid(ii).dblY1 + dbl_Y + dblOffSetY
+                        dbl_X1 = Data.SudtSolid(ii).dblX1 + dbl_X + dblOffSetX
+                        dbl_Y1 = Data.SudtSolid(ii).dblY1 + dbl_Y + dblOffSetY
                         ' Only the first point is moved here. The remaining fields are passed
                         ' on as stored, the third with the turn added.
                         dbl_asize = Data.SudtSolid(ii).dblX2
@@ -269,12 +269,12 @@ Module ZahyoDataSet
                         dbl_csize = Data.SudtSolid(ii).dblX4
                         dbl_dsize = Data.SudtSolid(ii).dblY4
 
-                        MojiRotation(dbl_X, dbl_Y, dbl_xuku, dbl_yuku, dbl_Kakudo)
+                        MojiRotation(dbl_X, dbl_Y, dbl_X1, dbl_Y1, dbl_Kakudo)
 
                         '角度を考えると中間点を移動するのは無理があるため、x1,y1のみ移動し、x3の角度を加算して角度を回転する
                         dbl_aku = dbl_aku + dbl_Kakudo * Math.PI / 180
 
-                        strBuf.Append(Data.SudtSolid(ii).strSolidType & " " & dbl_xuku & " " & dbl_yuku & " " & dbl_asize & " " & dbl_bsize & " " & dbl_aku & " " & dbl_bkaku & " " & dbl_csize & " " & dbl_dsize & vbCrLf)
+                        strBuf.Append(Data.SudtSolid(ii).strSolidType & " " & dbl_X1 & " " & dbl_Y1 & " " & dbl_asize & " " & dbl_bsize & " " & dbl_aku & " " & dbl_bkaku & " " & dbl_csize & " " & dbl_dsize & vbCrLf)
 
                 End Select
 
@@ -285,10 +285,10 @@ Module ZahyoDataSet
         If UBound(Data.SudtMoji) Then
             For ii = 1 To UBound(Data.SudtMoji)
 
-                dbl_xuku = Data.SudtMoji(ii).dblX1 + dbl_X + dblOffSetX
-                dbl_yuku = Data.SudtMoji(ii).dblY1 + dbl_Y + dblOffSetY
+                dbl_X1 = Data.SudtMoji(ii).dblX1 + dbl_X + dblOffSetX
+                dbl_Y1 = Data.SudtMoji(ii).dblY1 + dbl_Y + dblOffSetY
 
-                MojiRotation(dbl_X, dbl_Y, dbl_xuku, dbl_yuku, dbl_Kakudo)
+                MojiRotation(dbl_X, dbl_Y, dbl_X1, dbl_Y1, dbl_Kakudo)
 
                 ' Type "0" also writes the width, height, spacing and colour.
                 If Data.SudtMoji(ii).strType = "0" Then
@@ -307,7 +307,7 @@ Module ZahyoDataSet
 
                 ' cc takes the anchor value exactly as stored.
                 strBuf.Append("cc" & Data.SudtMoji(ii).intKiten & vbCrLf)
-                strBuf.Append(Data.SudtMoji(ii).strMojiZokusei & " " & dbl_xuku & " " & dbl_yuku & " " & dbl_asize & " " & dbl_bsize & " """ & Data.SudtMoji(ii).strString & vbCrLf)
+                strBuf.Append(Data.SudtMoji(ii).strMojiZokusei & " " & dbl_X1 & " " & dbl_Y1 & " " & dbl_asize & " " & dbl_bsize & " """ & Data.SudtMoji(ii).strString & vbCrLf)
             Next
         End If
 
